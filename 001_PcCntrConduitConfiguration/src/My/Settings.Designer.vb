@@ -63,6 +63,16 @@ Namespace My
                 Return CType(Me("PcCntrConduitConfiguration_KeywordWebService_ArticleCode"),String)
             End Get
         End Property
+        
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.SpecialSettingAttribute(Global.System.Configuration.SpecialSetting.WebServiceUrl),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("http://localhost/MyWebService/Keyword.asmx")>  _
+        Public ReadOnly Property PcCntrConduitConfiguration_KeywordWebService_Keyword() As String
+            Get
+                Return CType(Me("PcCntrConduitConfiguration_KeywordWebService_Keyword"),String)
+            End Get
+        End Property
     End Class
 End Namespace
 
