@@ -11,15 +11,17 @@ namespace PieceCounterConduit.Tests
 {
     public class StoreTests
     {
-        public static readonly string ConduitStore = Path.Combine(
+        private static readonly string ConduitStore = Path.Combine(
             Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "PieceCounterConduit", "PieceCounterConduit.sqlite3");
 
-        internal static void Sql(string fileName, string sql)
+        private static void Sql(string fileName, string sql, string value = null)
         {
             using (var connection = new SQLiteConnection("Data Source=" + fileName))
             {
                 connection.Open();
-                new SQLiteCommand(sql, connection).ExecuteNonQuery();
+                var command = new SQLiteCommand(sql, connection);
+                command.Parameters.AddWithValue("@value", value);
+                command.ExecuteNonQuery();
             }
         }
 
@@ -43,7 +45,7 @@ namespace PieceCounterConduit.Tests
         public void EnsureCompatibilityAddsMissingColumnsAndKeepsRows()
         {
             string fileName = Path.GetTempFileName();
-            Sql(fileName, "CREATE TABLE AppConfig (AppConfigId INTEGER PRIMARY KEY, ConduitUserName TEXT); INSERT INTO AppConfig VALUES (1, 'old')");
+            Sql(fileName, "CREATE TABLE AppConfig (AppConfigId INTEGER PRIMARY KEY, ConduitUserName TEXT); INSERT INTO AppConfig VALUES (1, @value)", "old");
             var store = new SQLiteDataStore(fileName);
             store.DiscoverTypes(typeof(AppConfig).Assembly);
 
