@@ -70,12 +70,11 @@ namespace WebServices
             switch (operation)
             {
                 case "PieceCounter.asmx/ValidateCustomer":
-                    bool valid = account.SequenceEqual(new[] { Arg(call, "ConduitUserName"), Arg(call, "ConduitPassword"), Arg(call, "CustomerCode") });
-                    Reply(context, PieceCounterNamespace, call.LocalName, w => w.WriteString(valid ? "true" : "false"));
+                    Reply(context, PieceCounterNamespace, call.LocalName, w => w.WriteString(IsAccount(call) ? "true" : "false"));
                     break;
 
                 case "PieceCounter.asmx/ProcessRequest":
-                    if (!account.SequenceEqual(new[] { Arg(call, "ConduitUserName"), Arg(call, "ConduitPassword"), Arg(call, "CustomerCode") }))
+                    if (!IsAccount(call))
                     {
                         Fault(context, "The customer account is not valid.");
                         break;
@@ -142,6 +141,11 @@ namespace WebServices
             var dataSet = new DataSet("Records");
             dataSet.Tables.Add(table);
             return w => ((IXmlSerializable)dataSet).WriteXml(w);
+        }
+
+        private static bool IsAccount(XmlElement call)
+        {
+            return account.SequenceEqual(new[] { Arg(call, "ConduitUserName"), Arg(call, "ConduitPassword"), Arg(call, "CustomerCode") });
         }
 
         private static string Arg(XmlElement call, string name)
