@@ -83,6 +83,10 @@ namespace PieceCounterConduit
             catch (Exception e)
             {
                 log.Error("Error in AcceptSocketCallback", e);
+
+                // Keep listening, unless this listener was stopped or replaced
+                if (ar.AsyncState == listener && listener.Server.IsBound)
+                    AcceptSocket();
             }
         }
 
