@@ -10,7 +10,7 @@ namespace OpenNETCF.ORM
     /// <summary>
     /// A store of [Entity] classes in one SQLite file: a table for each entity, a column for each [Field].
     /// </summary>
-    public class SQLiteDataStore
+    public class SQLiteDataStore : IDisposable
     {
         private readonly string fileName;
         private readonly List<Type> entityTypes = new List<Type>();
@@ -146,6 +146,18 @@ namespace OpenNETCF.ORM
                 + " WHERE " + Quote(key.Name) + " = @p" + fields.Length;
             object[] values = fields.Select(f => f.GetValue(item)).Concat(new[] { key.GetValue(item) }).ToArray();
             Execute(connection => NonQuery(connection, sql, values));
+        }
+
+        /// <summary>
+        /// Closes the persistent connection.
+        /// </summary>
+        public void Dispose()
+        {
+            if (persistentConnection != null)
+            {
+                persistentConnection.Dispose();
+                persistentConnection = null;
+            }
         }
 
         private static PropertyInfo[] Fields(Type type)

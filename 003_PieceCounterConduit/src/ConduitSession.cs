@@ -246,9 +246,12 @@ namespace PieceCounterConduit
             log.Info("Closing all TCP Sockets");
             try
             {
-                foreach (var cs in sessionCollection)
+                lock (lockObj)
                 {
-                    cs.CloseSocket();
+                    foreach (var cs in sessionCollection)
+                    {
+                        cs.CloseSocket();
+                    }
                 }
             }
             catch (Exception e)
@@ -268,8 +271,8 @@ namespace PieceCounterConduit
                     if (socket.Connected)
                     {
                         socket.Shutdown(SocketShutdown.Both);
-                        socket.Close();
                     }
+                    socket.Close();
                 }
             }
             catch (Exception e)
@@ -282,14 +285,11 @@ namespace PieceCounterConduit
         {
             log.Info("Removing session from HashSet");
 
-            if (sessionCollection.Contains(this))
+            lock (lockObj)
             {
-                lock (lockObj)
+                if (sessionCollection.Contains(this))
                 {
-                    if (sessionCollection.Contains(this))
-                    {
-                        sessionCollection.Remove(this);
-                    }
+                    sessionCollection.Remove(this);
                 }
             }
         }

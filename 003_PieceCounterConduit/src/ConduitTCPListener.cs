@@ -25,6 +25,7 @@ namespace PieceCounterConduit
                 //Get App Config
                 PieceCounterConduitDataContext dc = new PieceCounterConduitDataContext();
                 appConfig = dc.GetAppConfig();
+                dc.Dispose();
 
                 log.Info("Starting TCP Listener");
                 listener = new TcpListener(IPAddress.Any, listeningPort);

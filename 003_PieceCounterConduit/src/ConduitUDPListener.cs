@@ -31,6 +31,7 @@ namespace PieceCounterConduit
             //Get App Config
             PieceCounterConduitDataContext dc = new PieceCounterConduitDataContext();
             appConfig = dc.GetAppConfig();
+            dc.Dispose();
 
             if (listener == null)
             {
