@@ -94,8 +94,6 @@ namespace PieceCounterConduit
 
             ConduitEnums.PACKET_TYPE pacType = (ConduitEnums.PACKET_TYPE)buffer[0];
             ConduitEnums.PACKET_MESSAGE pacMsg = (ConduitEnums.PACKET_MESSAGE)buffer[1];
-            byte pacVer = buffer[2];
-            Int32 SN = BitConverter.ToInt32(buffer, 3);
 
             //PT_KEEP_ALIVE support: no reply is sent
             if (pacType == ConduitEnums.PACKET_TYPE.PT_KEEP_ALIVE)
